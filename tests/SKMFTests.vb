@@ -6,13 +6,14 @@ Public Class SKMFTests
 	Implements IDisposable
 
 	Private ReadOnly mstrDB As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".db")
+	Private ReadOnly mstrConnection As String = "Data Source=" & mstrDB & ";Pooling=False"
 	Private ReadOnly mstrLog As String = Path.Combine(AppContext.BaseDirectory, "ERR.log")
 	Private ReadOnly mobjSKMF As New mclsSKMF
 	Private ReadOnly mintToday As Integer = CInt(Format(Now, "yyyyMMdd"))
 	Private ReadOnly mintStart As Integer = CInt(Format(Now, "HHmmss"))
 
 	Public Sub New()
-		mobjSKMF.mcnnMate.ConnectionString = "Data Source=" & mstrDB & ";Pooling=False"
+		mobjSKMF.mcnnMate.ConnectionString = mstrConnection
 		mobjSKMF.mcnnMate.Open()
 		Exec(File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "SKMF.sql")))
 	End Sub
@@ -29,7 +30,7 @@ Public Class SKMFTests
 
 	' The first column of the first row, as committed, through a second connection.
 	Private Function Query(strSQL As String) As Object
-		Dim cnn As New OracleConnection With {.ConnectionString = "Data Source=" & mstrDB & ";Pooling=False"}
+		Dim cnn As New OracleConnection With {.ConnectionString = mstrConnection}
 		cnn.Open()
 		Dim drd As OracleDataReader = New OracleCommand With {.CommandText = strSQL, .Connection = cnn}.ExecuteReader()
 		Query = If(drd.Read(), drd(0), Nothing)
