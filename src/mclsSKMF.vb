@@ -315,8 +315,9 @@ Public Class mclsSKMF
     End If
 
     ' fncSQL_Read_Exec leaves the reader open in both outcomes, including no rows, so it is closed
-    ' here. mcmdMate cannot run another command while it is open.
-    drdMate.Close()
+    ' here. mcmdMate cannot run another command while it is open. A read that failed before any
+    ' reader was made leaves none to close.
+    If drdMate IsNot Nothing Then drdMate.Close()
 
   End Function
 

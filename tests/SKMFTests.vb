@@ -100,6 +100,9 @@ Public Class SKMFTests
 		mobjSKMF.mintKaisya = 2
 		Assert.False(mobjSKMF.fncSKmf_Check())
 		Assert.Null(mobjSKMF.mstrKmf_Name)
+
+		' The first check on a connection that is not open gives False: there is no reader to close.
+		Assert.False(New mclsSKMF().fncSKmf_Check())
 	End Sub
 
 	<Fact>
