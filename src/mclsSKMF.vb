@@ -347,9 +347,8 @@ Public Class mclsSKMF
       End If
 
     Catch ex As Exception
-      ' On error only the SQL text is logged. The exception detail is dropped and False looks the
-      ' same as "no rows".
-      mobjcommDB.psbログ出力ERR(mstrPGMID, strSQL, Nothing)
+      ' On error the SQL text and the exception are logged. The return is False, as for "no rows".
+      mobjcommDB.psbログ出力ERR(mstrPGMID, strSQL, ex)
       fncSQL_Read_Exec = False
     End Try
 
