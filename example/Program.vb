@@ -12,13 +12,9 @@ Module Program
 		File.Delete("skmf.db")
 		mobjSKMF.mcnnMate.ConnectionString = "Data Source=skmf.db"
 		mobjSKMF.mcnnMate.Open()
-		Try
-			Exec("SELECT COUNT(*) FROM SKMF")
-		Catch ex As Exception
-			Dim cmdCreate As New OracleCommand With {.CommandText = File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "SKMF.sql")), .Connection = mobjSKMF.mcnnMate}
-			cmdCreate.ExecuteNonQuery()
-			Console.WriteLine("SKMF created from SKMF.sql")
-		End Try
+		Dim cmdCreate As New OracleCommand With {.CommandText = File.ReadAllText(Path.Combine(AppContext.BaseDirectory, "SKMF.sql")), .Connection = mobjSKMF.mcnnMate}
+		cmdCreate.ExecuteNonQuery()
+		Console.WriteLine("SKMF created from SKMF.sql")
 
 		mobjSKMF.subSKMF_Clear_All()
 		Console.WriteLine("subSKMF_Clear_All: rows " & mobjSKMF.mudtSKMF.Length)
