@@ -288,8 +288,6 @@ Public Class mclsSKMF
   '********************************************************************************
   Public Function fncSKmf_Check() As Boolean
     Dim strSQL As String = Nothing
-    Dim strPGMID As String
-    strPGMID = mstrPGMID
     fncSKmf_Check = False
 
     ' The row is found by CCD, not CD. The delete builders key on CD instead, so both fields must
@@ -370,10 +368,9 @@ Public Class mclsSKMF
 
       End With
       mcmdMate.Transaction = mtrnOracle
-      Dim ret As Integer
       ' The affected row count is not checked. An UPDATE whose KAISYA and CCD match no row still
       ' commits and returns True.
-      ret = mcmdMate.ExecuteNonQuery()
+      mcmdMate.ExecuteNonQuery()
 
       ' Every write is committed on its own, so a later failure cannot undo a record already saved
       ' by an earlier call.
@@ -405,7 +402,6 @@ Public Class mclsSKMF
   Public Function FncSQL_write_Exec_No(strSQL As String) As Boolean
     Try
 
-      Dim ret As Integer
       With mcmdMate
         .CommandType = CommandType.Text
         .CommandText = strSQL
@@ -415,7 +411,7 @@ Public Class mclsSKMF
       ' This takes whatever transaction mtrnOracle holds and never commits it. The caller must
       ' begin it on mcnnMate beforehand and commit or roll it back afterwards.
       mcmdMate.Transaction = mtrnOracle
-      ret = mcmdMate.ExecuteNonQuery()
+      mcmdMate.ExecuteNonQuery()
 
       FncSQL_write_Exec_No = True
 
@@ -441,7 +437,6 @@ Public Class mclsSKMF
     mobjcommDB.pfcGetSysdate()
 
     With mudtSKMF(0)
-      strSQL = Nothing
       strSQL = strSQL & "UPDATE SKMF SET "
       strSQL = strSQL & "  CD   = " & .mlngCD
       ' Single quotes are doubled to stay inside the SQL literal. For example it's is written as
