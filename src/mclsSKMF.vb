@@ -384,9 +384,6 @@ Public Class mclsSKMF
       ' text is then logged and False returned.
       mtrnOracle.Rollback()
       mobjcommDB.psbログ出力ERR(mstrPGMID, strSQL, Nothing)
-      ' Any exception rolls back the shared transaction here, so statements the caller ran earlier
-      ' in it are undone too. The caller should treat the transaction as finished after a False
-      ' return.
       fncSQL実行 = False
 
     End Try
@@ -416,6 +413,9 @@ Public Class mclsSKMF
       FncSQL_write_Exec_No = True
 
     Catch ex As Exception
+      ' Any exception rolls back the shared transaction here, so statements the caller ran earlier
+      ' in it are undone too. The caller should treat the transaction as finished after a False
+      ' return.
       mtrnOracle.Rollback()
       mobjcommDB.psbログ出力ERR(mstrPGMID, strSQL, Nothing)
       FncSQL_write_Exec_No = False
