@@ -70,7 +70,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job1_ClearAll_LeavesOneRowOfZerosAndEmptyStrings()
+	Public Sub ClearAll_LeavesOneRowOfZerosAndEmptyStrings()
 		ReDim mobjSKMF.mudtSKMF(2)
 		mobjSKMF.mudtSKMF(0).mlngCD = 5
 		mobjSKMF.mudtSKMF(0).mdecGENDO = 1.5D
@@ -84,7 +84,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job2_Check_FindsByKaisyaAndCCD_NullNameIsSpace_NoneGivesNothing()
+	Public Sub Check_FindsByKaisyaAndCCD_NullNameIsSpace_NoneGivesNothing()
 		Assert.True(Register(1, 10, 11, "Yamada"))
 		Exec("INSERT INTO SKMF (KAISYA, CD, CCD, NM) VALUES (1, 20, 21, NULL)")
 
@@ -106,7 +106,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job3_Register_StoresEveryFieldInItsColumn_WithTheDatesOfNow()
+	Public Sub Register_StoresEveryFieldInItsColumn_WithTheDatesOfNow()
 		Dim objRow As ValueType = New mclsSKMF.Data
 		Dim intValue As Integer = 100
 		mobjSKMF.subSKMF_Clear_All()
@@ -131,7 +131,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job4_Change_UpdatesTheRowOfKaisyaAndCCD_DelflagFollowsDeldate()
+	Public Sub Change_UpdatesTheRowOfKaisyaAndCCD_DelflagFollowsDeldate()
 		Assert.True(Register(1, 10, 11, "Yamada"))
 		Assert.True(Register(1, 10, 12, "Other"))
 		Exec("UPDATE SKMF SET SETDATE = 20200101")
@@ -153,7 +153,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job5_FlagDelete_KeepsTheRowWithDelflagAndDatesOfNow()
+	Public Sub FlagDelete_KeepsTheRowWithDelflagAndDatesOfNow()
 		Dim strSQL As String = Nothing
 		Assert.True(Register(1, 10, 11, "Yamada"))
 		mobjSKMF.mintKaisya = 1
@@ -168,7 +168,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job6_Delete_RemovesEveryRowOfKaisyaAndCD()
+	Public Sub Delete_RemovesEveryRowOfKaisyaAndCD()
 		Dim strSQL As String = Nothing
 		Assert.True(Register(1, 10, 11, "A"))
 		Assert.True(Register(1, 10, 12, "B"))
@@ -184,7 +184,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job7_WritesInTheCallersTransaction_CommitTogether_OneFailureRollsAllBack()
+	Public Sub WritesInTheCallersTransaction_CommitTogether_OneFailureRollsAllBack()
 		Dim strFlag As String = Nothing
 		Dim strDelete As String = Nothing
 		Assert.True(Register(1, 10, 11, "A"))
@@ -207,7 +207,7 @@ Public Class SKMFTests
 	End Sub
 
 	<Fact>
-	Public Sub Job8_FailedRegisterAndChange_ReturnFalse_RollBack_AndLogPgmidWithSQL()
+	Public Sub FailedRegisterAndChange_ReturnFalse_RollBack_AndLogPgmidWithSQL()
 		Exec("DROP TABLE SKMF")
 		Dim intLines As Integer = LogLines().Length
 
