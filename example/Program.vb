@@ -1,5 +1,5 @@
 '************************************************************************************************
-'* The short example: a caller's part with mclsSKMF, through the jobs of shared/JOBS.md in order.
+'* The short example: a caller's part with mclsSKMF, through each of its members in turn.
 '************************************************************************************************
 Module Program
 
@@ -34,12 +34,12 @@ Module Program
 
 		mobjSKMF.mlngCD = 1001
 		mobjSKMF.Sub削除対象_SQL_作成(strSQL)
-		Console.WriteLine("Sub削除対象_SQL_作成 1001: " & RunInTransaction(strSQL) & ", DELFLAG " & Exec("SELECT DELFLAG FROM SKMF WHERE CD = 1001"))
+		Console.WriteLine("Sub削除対象_SQL_作成 1001: " & RunInTransaction(strSQL) & ", DELFLAG " & Query("SELECT DELFLAG FROM SKMF WHERE CD = 1001"))
 		Lookup(1001)
 
 		mobjSKMF.mlngCD = 1002
 		mobjSKMF.Sub削除_SQL_作成(strSQL)
-		Console.WriteLine("Sub削除_SQL_作成 1002: " & RunInTransaction(strSQL) & ", rows left " & Exec("SELECT COUNT(*) FROM SKMF WHERE CD = 1002"))
+		Console.WriteLine("Sub削除_SQL_作成 1002: " & RunInTransaction(strSQL) & ", rows left " & Query("SELECT COUNT(*) FROM SKMF WHERE CD = 1002"))
 		Lookup(1002)
 
 		mobjSKMF.mcnnMate.Close()
@@ -70,10 +70,10 @@ Module Program
 	End Function
 
 	' Runs one statement on mcnnMate and gives the first column of its first row.
-	Private Function Exec(strSQL As String) As Object
+	Private Function Query(strSQL As String) As Object
 		Dim cmd As New OracleCommand With {.CommandText = strSQL, .Connection = mobjSKMF.mcnnMate}
 		Dim drd As OracleDataReader = cmd.ExecuteReader()
-		Exec = If(drd.Read(), drd(0), Nothing)
+		Query = If(drd.Read(), drd(0), Nothing)
 		drd.Close()
 	End Function
 
